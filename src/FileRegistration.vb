@@ -137,6 +137,7 @@ Module FileRegistration
 	End Sub
 
 	Private Sub OutputMsg(ByVal Msg As String)
+		Console.WriteLine(Msg)
 	End Sub
 
 
