@@ -37,7 +37,7 @@ End Class
 
 Public Module Host
 
-	Const SMART_TAG_KEY_PATH As String = "Software\Microsoft\Office\Common\Smart Tag"
+	Public Const SMART_TAG_KEY_PATH As String = "Software\Microsoft\Office\Common\Smart Tag"
 
 	Public Sub Main(ByVal args() As String)
 		If args.Length = 0 Then

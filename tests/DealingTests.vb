@@ -16,9 +16,13 @@ Public Class DealingStandIn : Implements IDisposable
 
 	' 例を別プロセスで（stubs/ を PATH に置いて）走らせ、その出力を返す
 	Public Shared Function Run(ParamArray args() As String) As String
-		Dim example As Process = Start("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Example.exe"), args)
+		Dim example As Process = StartExample(args)
 		Run = example.StandardOutput.ReadToEnd()
 		example.WaitForExit()
+	End Function
+
+	Public Shared Function StartExample(ParamArray args() As String) As Process
+		Return Start("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Example.exe"), args)
 	End Function
 
 	Public Shared Function Start(ByVal program As String, ByVal first As String, ParamArray args() As String) As Process

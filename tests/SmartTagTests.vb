@@ -1,9 +1,8 @@
 ' 各ジョブを、例 (example/) がホストと regasm の役で組むとおりに試す
 <Collection("Dealing")>
 Public Class SmartTagTests
-	Const SMART_TAG_KEY_PATH As String = "Software\Microsoft\Office\Common\Smart Tag"
-	Const ACTION_KEY_PATH As String = SMART_TAG_KEY_PATH & "\Actions\{E0B2376A-CC1D-4c50-9B8D-22015D0B2977}"
-	Const RECOGNIZER_KEY_PATH As String = SMART_TAG_KEY_PATH & "\Recognizers\{9E366C28-D455-4a71-BC54-93AA821FD925}"
+	Const ACTION_KEY_PATH As String = Host.SMART_TAG_KEY_PATH & "\Actions\{E0B2376A-CC1D-4c50-9B8D-22015D0B2977}"
+	Const RECOGNIZER_KEY_PATH As String = Host.SMART_TAG_KEY_PATH & "\Recognizers\{9E366C28-D455-4a71-BC54-93AA821FD925}"
 
 	Private ReadOnly standIn As DealingStandIn
 
@@ -25,7 +24,7 @@ Public Class SmartTagTests
 	End Sub
 
 	Private Shared Sub RegisterTwice()
-		Registry.CurrentUser.DeleteSubKeyTree(SMART_TAG_KEY_PATH, False)
+		Registry.CurrentUser.DeleteSubKeyTree(Host.SMART_TAG_KEY_PATH, False)
 		Dim failure As String = Nothing
 		Try
 			Recognizer.Register(String.Empty)
@@ -90,7 +89,7 @@ Public Class SmartTagTests
 	End Sub
 
 	<Fact> Public Sub Verb4ShowsTheDetailsInAMessageBox()
-		Dim example As Process = DealingStandIn.Start("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Example.exe"), "Acme", "4")
+		Dim example As Process = DealingStandIn.StartExample("Acme", "4")
 		' 箱が出るのを待ち、その題を読んで Return で閉じる
 		Dim xdotool As Process = DealingStandIn.Start("xdotool", "search", "--sync", "--onlyvisible", "--name", ".", "getwindowname", "%1", "key", "Return")
 		Assert.Equal("製造元情報", xdotool.StandardOutput.ReadLine())
