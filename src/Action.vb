@@ -61,6 +61,7 @@ Public Class Action : Implements ISmartTagAction
 		    dealingWebService.Url = _
 		      CType(RegConfKey.GetValue(Recognizer.REG_CONF_WEB_SERVICE_URL, _
 		        dealingWebService.Url), String)
+			RegConfKey.Close()
 		End If
 
 		' Called before the verb is examined, so every verb needs the service reachable, even an

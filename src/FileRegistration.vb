@@ -110,6 +110,7 @@ Module FileRegistration
 
 					smartTagInfo.SetValue("Assembly", sysType.Assembly.FullName)
 					smartTagInfo.SetValue("Type", sysType.FullName)
+					smartTagInfo.Close()
 
 					OutputMsg(sysType.Name + " registered with SmartTags successfully")
 

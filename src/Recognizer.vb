@@ -55,6 +55,7 @@ Public Class Recognizer : Implements ISmartTagRecognizer
 		    dealingWebService.Url = _
 		      CType(RegConfKey.GetValue(REG_CONF_WEB_SERVICE_URL, _
 		        dealingWebService.Url), String)
+			RegConfKey.Close()
 		 End If
 		 
 		' Called once per instance, so names added on the server later are not recognized by this
@@ -189,7 +190,10 @@ Public Class Recognizer : Implements ISmartTagRecognizer
 		FileRegistration.RegSmartTag(RegKey, False)
 
 		'  webserviceのurlを格納したキー自身を消去する
-		If (Not (Microsoft.Win32.Registry.LocalMachine.OpenSubKey(REG_CONF_KEY_ROOT_PATH) Is Nothing)) Then
+		Dim RegConfRootKey As Microsoft.Win32.RegistryKey = _
+			Microsoft.Win32.Registry.LocalMachine.OpenSubKey(REG_CONF_KEY_ROOT_PATH)
+		If (Not (RegConfRootKey Is Nothing)) Then
+			RegConfRootKey.Close()
 			' Removes the whole tree, so instances created afterwards use the proxy's default URL.
 			Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(REG_CONF_KEY_ROOT_PATH)
 		End If
