@@ -105,15 +105,15 @@ Public Class Action : Implements ISmartTagAction
 			' 製造元との打合せ予定の追加のためOutlookスケジュール表示
 			Dim oApp As New Outlook.Application()
 
-			Dim objNewIteterm As Outlook.AppointmentItem = _
+			Dim objNewItem As Outlook.AppointmentItem = _
 				CType(oApp.CreateItem(Outlook.OlItemType.olAppointmentItem), _
 				Outlook.AppointmentItem)
 
 			' Only Start, importance and subject are set, and the item is displayed, not saved.
-			objNewIteterm.Start = DateTime.Now()
-			objNewIteterm.Importance = Outlook.OlImportance.olImportanceHigh
-			objNewIteterm.Subject = maker.Name & "との打ち合わせ"
-			objNewIteterm.Display()
+			objNewItem.Start = DateTime.Now()
+			objNewItem.Importance = Outlook.OlImportance.olImportanceHigh
+			objNewItem.Subject = maker.Name & "との打ち合わせ"
+			objNewItem.Display()
 
 			Return
 
