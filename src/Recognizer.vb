@@ -99,19 +99,19 @@ Public Class Recognizer : Implements ISmartTagRecognizer
 		'リコグナイズ処理
 		'可能性のある単語をすべて取得（ユーザはEXCELでは、可能性のある単語に対し下線が引かれるようにする）
 		'ここでは動作を分かりやすくするため、リストに登録されている単語をすべて取得するものとする
-		Dim namId, inStart, inLength As Integer
-		Dim strNam, strPropertyValue As String
+		Dim makerId, inStart, inLength As Integer
+		Dim strMakerName, strPropertyValue As String
 		Dim propertyBag As ISmartTagProperties
 
 		'リストに登録されているワードを含む文字列をすべて取得
-		For Each namId In recognizedWords.Keys
+		For Each makerId In recognizedWords.Keys
 
-			strNam = CType(recognizedWords(namId), String)
+			strMakerName = CType(recognizedWords(makerId), String)
 
 			' InStr is 1-based, returns 0 when the name is absent, and CompareMethod.Text ignores
 			' case. For example, "ACME" in "by Acme Co" gives 4.
-			inStart = InStr(strText, strNam, CompareMethod.Text)
-			inLength = strNam.Length()
+			inStart = InStr(strText, strMakerName, CompareMethod.Text)
+			inLength = strMakerName.Length()
 			strPropertyValue = ""
 
 			While inStart > 0
@@ -137,7 +137,7 @@ Public Class Recognizer : Implements ISmartTagRecognizer
 				propertyBag.Write("LocaleID", CStr(LocaleID))
 
 				' プロパティパック
-				propertyBag.Write(PROPERTY_KEY_MAKER_ID, namId.ToString())
+				propertyBag.Write(PROPERTY_KEY_MAKER_ID, makerId.ToString())
 
 				' The 1-based position goes straight to CommitSmartTag. Action reads the maker id
 				' back as an Integer under PROPERTY_KEY_MAKER_ID, so both sides must agree on the
@@ -146,9 +146,9 @@ Public Class Recognizer : Implements ISmartTagRecognizer
 
 				' The search resumes after the match, so matches never overlap: a match at 4 of
 				' length 4 resumes at 8.
-				inStart = InStr(inStart + inLength, strText, strNam, CompareMethod.Text)
+				inStart = InStr(inStart + inLength, strText, strMakerName, CompareMethod.Text)
 			End While
-		Next namId
+		Next makerId
 		
 	End Sub
 
