@@ -70,10 +70,6 @@ Public Class Action : Implements ISmartTagAction
 			
 		If VerbID = MENU_ID_DISP_HOMEPAGE Then
 			' 企業のホームページを参照
-			Dim p As New System.Diagnostics.Process()
-
-			' イベントを発生させない
-			p.EnableRaisingEvents = False
 
 			' Only absolute http or https URLs are launched; anything else returns quietly.
 			Dim homepage As Uri = GetHomepageUri(maker.Url)
