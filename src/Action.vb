@@ -246,9 +246,9 @@ Public Class Action : Implements ISmartTagAction
 		' Built once per instance, on first use.
 		If menuList Is Nothing Then
 
-			' Must equal the highest MENU_ID. Adding a verb means raising both, or its assignment
+			' The highest MENU_ID. A verb added after it must take its place here, or its assignment
 			' below throws.
-			Dim LAST_ID As Integer = 4
+			Dim LAST_ID As Integer = MENU_ID_DISP_DETAIL
 			ReDim menuList(LAST_ID - 1)
 
 			' 製造元ホームページを参照
